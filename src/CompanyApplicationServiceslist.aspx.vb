@@ -1,4 +1,4 @@
-Partial Class CompanyApplicationServiceslist
+Partial Public Class CompanyApplicationServiceslist
     Inherits AspNetMaker9_Travel_System_Centralized
 
     '
