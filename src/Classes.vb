@@ -147,7 +147,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         End Function
 
         Public Function GetValue(ByVal name As String) As String
-            Return Convert.ToString(HttpContext.Current.Request.Form(FormName(name)))
+            Return If(HttpContext.Current.Request.Form(FormName(name)), "")
         End Function
     End Class
 #End Region
