@@ -12,7 +12,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Public Sub New(ByVal APage As AspNetMakerPage)
             MyBase.New(APage, "Agents")
             AgentID = AddField("AgentID", 3, isKey:=True)
-            AgentID.FldErrMsg = Language.Phrase("IncorrectInteger") & " " & AgentID.FldCaption
+            AgentID.FldErrMsg = Language.Phrase("IncorrectInteger") & " - " & AgentID.FldCaption
             AgentName_Unused = AddField("AgentName_Unused", 202)
             CountryID = AddField("CountryID", 3)
             Phone = AddField("Phone", 202)
@@ -95,9 +95,9 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             ApplicationID = AddField("ApplicationID", 3)
             ApplicationServiceID = AddField("ApplicationServiceID", 3)
             FromDate = AddField("FromDate", 135, 7)
-            FromDate.FldErrMsg = Language.Phrase("IncorrectDateDMY") & " " & FromDate.FldCaption
+            FromDate.FldErrMsg = Language.Phrase("IncorrectDateDMY") & " - " & FromDate.FldCaption
             ToDate = AddField("ToDate", 135, 7)
-            ToDate.FldErrMsg = Language.Phrase("IncorrectDateDMY") & " " & ToDate.FldCaption
+            ToDate.FldErrMsg = Language.Phrase("IncorrectDateDMY") & " - " & ToDate.FldCaption
             IsActive = AddField("IsActive", 11)
             Price = AddField("Price", 6)
             CurrencyID = AddField("CurrencyID", 3)
