@@ -377,64 +377,43 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
         ' Recordset Selecting event
         Public Sub Recordset_Selecting(ByRef filter As String)
-
-            ' Enter your code here
         End Sub
 
         ' Recordset Selected event
         Public Sub Recordset_Selected(ByVal rs As SqlDataReader)
-
-            'Response.Write("Recordset Selected")
         End Sub
 
         ' Recordset Search Validated event
         Public Sub Recordset_SearchValidated()
-
-            ' Enter your code here
         End Sub
 
         ' Recordset Searching event
         Public Sub Recordset_Searching(ByRef filter As String)
-
-            ' Enter your code here
         End Sub
 
         ' Row Selecting event
         Public Sub Row_Selecting(ByRef filter As String)
-
-            ' Enter your code here
         End Sub
 
         ' Row Selected event
         Public Sub Row_Selected(ByRef rs As OrderedDictionary)
-
-            'Response.Write("Row Selected")
         End Sub
 
         ' Row Rendering event
         Public Sub Row_Rendering()
-
-            ' Enter your code here
         End Sub
 
         ' Row Rendered event
         Public Sub Row_Rendered()
-
-            ' Enter your code here
         End Sub
 
         ' Row Updating event
         Public Function Row_Updating(ByVal rsold As OrderedDictionary, ByRef rsnew As OrderedDictionary) As Boolean
-
-            ' Enter your code here
-            ' To cancel, set return value to False and error message to CancelMessage
             Return True
         End Function
 
         ' Row Updated event
         Public Sub Row_Updated(ByVal rsold As OrderedDictionary, ByVal rsnew As OrderedDictionary)
-
-            'Response.Write("Row Updated")
         End Sub
 
 #End Region
