@@ -442,8 +442,8 @@ Partial Public Class ApplicationServiceslist
                     StartRec = (nPageNo - 1) * DisplayRecs + 1
                     If (StartRec <= 0) Then
                         StartRec = 1
-                    ElseIf (StartRec >= (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1) Then
-                        StartRec = (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1
+                    ElseIf (StartRec >= ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1) Then
+                        StartRec = ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1
                     End If
                     ApplicationServices.StartRecordNumber = StartRec
                 End If
@@ -457,10 +457,10 @@ Partial Public Class ApplicationServiceslist
             ElseIf (StartRec > TotalRecs) Then ' Avoid starting record > total records
                 ' With no records, (0 - 1) \ 20 is 0 because \ truncates toward zero, so StartRec
                 ' becomes 1 rather than 0 or a negative value.
-                StartRec = (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1 ' Point to last page first record
+                StartRec = ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1 ' Point to last page first record
                 ApplicationServices.StartRecordNumber = StartRec
             ElseIf ((StartRec - 1) Mod DisplayRecs <> 0) Then
-                StartRec = (StartRec - 1) \ DisplayRecs * DisplayRecs + 1 ' Point to page boundary
+                StartRec = ((StartRec - 1) \ DisplayRecs) * DisplayRecs + 1 ' Point to page boundary
                 ApplicationServices.StartRecordNumber = StartRec
             End If
         End Sub

@@ -229,7 +229,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             If PageSize <= 0 Then PageSize = Math.Max(TotalRecs, 1)
             If StartRec < 1 Then StartRec = 1
             RecordCount = Math.Max(TotalRecs, 0)
-            Dim lastStart As Integer = Math.Max(RecordCount - 1, 0) \ PageSize * PageSize + 1
+            Dim lastStart As Integer = (Math.Max(RecordCount - 1, 0) \ PageSize) * PageSize + 1
             CurrentPage = (StartRec - 1) \ PageSize + 1
             PageCount = IIf(RecordCount > 0, (RecordCount - 1) \ PageSize + 1, 0)
             FromIndex = IIf(RecordCount > 0, StartRec, 0)

@@ -400,8 +400,8 @@ Partial Public Class ClientCompanylist
                     StartRec = (nPageNo - 1) * DisplayRecs + 1
                     If (StartRec <= 0) Then
                         StartRec = 1
-                    ElseIf (StartRec >= (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1) Then
-                        StartRec = (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1
+                    ElseIf (StartRec >= ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1) Then
+                        StartRec = ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1
                     End If
                     ClientCompany.StartRecordNumber = StartRec
                 End If
@@ -413,10 +413,10 @@ Partial Public Class ClientCompanylist
                 StartRec = 1 ' Reset start record counter
                 ClientCompany.StartRecordNumber = StartRec
             ElseIf (StartRec > TotalRecs) Then ' Avoid starting record > total records
-                StartRec = (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1 ' Point to last page first record
+                StartRec = ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1 ' Point to last page first record
                 ClientCompany.StartRecordNumber = StartRec
             ElseIf ((StartRec - 1) Mod DisplayRecs <> 0) Then
-                StartRec = (StartRec - 1) \ DisplayRecs * DisplayRecs + 1 ' Point to page boundary
+                StartRec = ((StartRec - 1) \ DisplayRecs) * DisplayRecs + 1 ' Point to page boundary
                 ClientCompany.StartRecordNumber = StartRec
             End If
         End Sub
