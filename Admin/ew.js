@@ -1,7 +1,8 @@
-// Client script of the administration pages: the page object, form checks, sorting and row highlight.
+// Client script of the administration pages: the page object, form checks, sorting, row highlight
+// and the search panel's lookup lists.
 
 var ewLanguage = {
-	Phrases: { EnterRequiredField: "Please enter required field" },
+	Phrases: { EnterRequiredField: "Please enter required field", HideHighlight: "Hide highlight", ShowHighlight: "Show highlight" },
 	Phrase: function(id) { return this.Phrases[id] || id; }
 };
 
@@ -48,6 +49,30 @@ function ew_MouseOut(e, row) {
 function ew_Click(e, row) {
 }
 
-// Called by the search panel on load; its selects are filled on the server
+// Fills list id again from the lookup page with the rows of its lookup SQL (s_<id>) for the value
+// of list parentId: "Please select" first, and the selected option stays selected
+function ew_UpdateOpt(id, parentId, async) {
+	var elm = document.getElementById(id), xhr = new XMLHttpRequest();
+	xhr.open("GET", "ewlookup.aspx?s=" + encodeURIComponent(document.getElementById("s_" + id).value) + "&f=" + encodeURIComponent(document.getElementById(parentId).value), async);
+	xhr.onload = function() {
+		var value = elm.value, rows = JSON.parse(xhr.responseText);
+		elm.options.length = 1;
+		for (var i = 0; i < rows.length; i++)
+			elm.options.add(new Option(rows[i][1], rows[i][0], false, rows[i][0] == value));
+	};
+	xhr.send();
+}
+
+// Lists of [id, parentId, async]
 function ew_UpdateOpts(lists) {
+	for (var i = 0; i < lists.length; i++)
+		ew_UpdateOpt(lists[i][0], lists[i][1], lists[i][2]);
+}
+
+// Shows or hides the search highlight (the elements of class name)
+function ew_ToggleHighlight(page, link, name) {
+	var hide = link.innerHTML == ewLanguage.Phrase("HideHighlight"), elms = document.getElementsByClassName(name);
+	for (var i = 0; i < elms.length; i++)
+		elms[i].style.display = hide ? "none" : "";
+	link.innerHTML = ewLanguage.Phrase(hide ? "ShowHighlight" : "HideHighlight");
 }

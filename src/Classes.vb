@@ -246,7 +246,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     ' Encrypts a text with the Tiny Encryption Algorithm (128-bit key from the key text, 64-bit
     ' blocks); the result is URL-safe base64
     Public Class cTEA
-        Public Shared Function Encrypt(ByVal Data As String, ByVal Key As String) As String
+        Private Shared Function KeyWords(ByVal Key As String) As UInteger()
             Dim k(3) As UInteger
             Dim kb(15) As Byte
             Dim keyBytes As Byte() = Text.Encoding.UTF8.GetBytes(Key)
@@ -254,6 +254,11 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             For i As Integer = 0 To 3
                 k(i) = BitConverter.ToUInt32(kb, i * 4)
             Next
+            Return k
+        End Function
+
+        Public Shared Function Encrypt(ByVal Data As String, ByVal Key As String) As String
+            Dim k As UInteger() = KeyWords(Key)
             Dim plain As Byte() = Text.Encoding.UTF8.GetBytes(Data)
             Dim buf((plain.Length \ 8 + 1) * 8 - 1) As Byte
             Array.Copy(plain, buf, plain.Length)
@@ -269,6 +274,24 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
                 BitConverter.GetBytes(v1).CopyTo(buf, b + 4)
             Next
             Return Convert.ToBase64String(buf).Replace("+", "-").Replace("/", "_").Replace("=", ".")
+        End Function
+
+        ' The inverse of Encrypt: the blocks decrypted, less the zero bytes that padded them
+        Public Shared Function Decrypt(ByVal Data As String, ByVal Key As String) As String
+            Dim k As UInteger() = KeyWords(Key)
+            Dim buf As Byte() = Convert.FromBase64String(Data.Replace("-", "+").Replace("_", "/").Replace(".", "="))
+            For b As Integer = 0 To buf.Length - 1 Step 8
+                Dim v0 As UInteger = BitConverter.ToUInt32(buf, b), v1 As UInteger = BitConverter.ToUInt32(buf, b + 4)
+                Dim sum As ULong = &H9E3779B9UL * 32
+                For r As Integer = 1 To 32
+                    v1 = CUInt((v1 - (CLng((((CULng(v0) << 4) And &HFFFFFFFFUL) + k(2)) Xor (v0 + sum) Xor ((v0 >> 5) + CULng(k(3)))) And &HFFFFFFFFL)) And &HFFFFFFFFL)
+                    v0 = CUInt((v0 - (CLng((((CULng(v1) << 4) And &HFFFFFFFFUL) + k(0)) Xor (v1 + sum) Xor ((v1 >> 5) + CULng(k(1)))) And &HFFFFFFFFL)) And &HFFFFFFFFL)
+                    sum -= &H9E3779B9UL
+                Next
+                BitConverter.GetBytes(v0).CopyTo(buf, b)
+                BitConverter.GetBytes(v1).CopyTo(buf, b + 4)
+            Next
+            Return Text.Encoding.UTF8.GetString(buf).TrimEnd(ChrW(0))
         End Function
     End Class
 #End Region

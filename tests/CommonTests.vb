@@ -87,4 +87,15 @@ Public Class CommonTests
         ew_AddFilter(filter, add)
         Assert.Equal(expected, filter)
     End Sub
+
+    ' The lookup page decrypts what the view encrypted: texts of a whole block, of part of one, and
+    ' of more than one byte a character
+    <Theory>
+    <InlineData("SELECT 1")>
+    <InlineData("SELECT [ServiceName] FROM [ApplicationServices] WHERE [ApplicationID] IN ({filter_value})")>
+    <InlineData("SELECT N'Zürich'")>
+    Public Sub Lookups_DecryptWhatWasEncrypted(ByVal sql As String)
+        Assert.Equal(sql, cTEA.Decrypt(cTEA.Encrypt(sql, EW_RANDOM_KEY), EW_RANDOM_KEY))
+        Assert.NotEqual(sql, cTEA.Decrypt(cTEA.Encrypt(sql, EW_RANDOM_KEY), "another key"))
+    End Sub
 End Class

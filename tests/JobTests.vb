@@ -156,6 +156,17 @@ Public Class JobTests
         html = w.Get(list & "?cmd=search&x_FromDate=31/02/2026&z_FromDate=%3E%3D").Body
         Assert.Contains("Incorrect date, format = dd/mm/yyyy - From Date", html)
         Assert.Equal(3, Total(html))
+
+        ' The search panel's service list, filled by the lookup page for the chosen application
+        Dim lookup As String = "ewlookup.aspx?f=2&s=" & Regex.Match(html, "id=""s_x_ApplicationServiceID"" value=""([^""]*)""").Groups(1).Value
+        Site.Exec("INSERT INTO ApplicationServices (ApplicationID, ServiceName) VALUES (1, 'Hotel search'), (2, 'Invoices')")
+        Try
+            html = w.Get(lookup).Body
+            Assert.Matches("^\[\[""\d+"",""Invoices""\]\]$", html)
+            Assert.Equal("[]", New Web().Get(lookup).Body)
+        Finally
+            Site.Exec("DELETE FROM ApplicationServices WHERE ServiceName IN ('Hotel search', 'Invoices')")
+        End Try
     End Sub
 
     <Fact>
