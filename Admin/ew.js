@@ -1,5 +1,5 @@
 // Client script of the administration pages: the page object, form checks, sorting, row highlight
-// and the search panel's lookup lists.
+// and the search panel's lookup lists and calendars.
 
 var ewLanguage = {
 	Phrases: { EnterRequiredField: "Please enter required field", HideHighlight: "Hide highlight", ShowHighlight: "Show highlight" },
@@ -75,4 +75,11 @@ function ew_ToggleHighlight(page, link, name) {
 	for (var i = 0; i < elms.length; i++)
 		elms[i].style.display = hide ? "none" : "";
 	link.innerHTML = ewLanguage.Phrase(hide ? "ShowHighlight" : "HideHighlight");
+}
+
+// Binds a calendar to field id, with the image cal_<id> as its trigger; dates as dd/mm/yyyy
+function ew_CreateCalendar(id) {
+	new Pikaday({ field: document.getElementById(id), trigger: document.getElementById("cal_" + id),
+		toString: function(d) { return ("0" + d.getDate()).slice(-2) + "/" + ("0" + (d.getMonth() + 1)).slice(-2) + "/" + d.getFullYear(); },
+		parse: function(v) { var m = v.split("/"); return v != "" && ew_CheckEuroDate(v) ? new Date(m[2], m[1] - 1, m[0]) : null; } });
 }

@@ -150,7 +150,12 @@ Public Class JobTests
         html = w.Get(list).Body
         Assert.Equal(1, Total(html))
         Assert.Contains("name=""x_FromDate"" id=""x_FromDate"" value=""15/02/2026""", html)
-        Assert.Contains("CompanyApplicationServices_Archivelist.aspx?showmaster=CompanyApplicationServices&ComAppServ_ID=", html)
+        Assert.Matches("CompanyApplicationServices_Archivelist.aspx\?showmaster=CompanyApplicationServices&ComAppServ_ID=\d+"">Details Company Application Services Archive</a>", html)
+        ' Each date field's "Pick date" image opens its calendar
+        For Each field In {"x_FromDate", "y_FromDate", "x_ToDate", "y_ToDate"}
+            Assert.Contains("id=""cal_" & field & """", html)
+            Assert.Contains("<script type=""text/javascript"">ew_CreateCalendar(""" & field & """);</script>", html)
+        Next
 
         Assert.Equal(3, Total(w.Get(list & "?cmd=reset").Body))
         html = w.Get(list & "?cmd=search&x_FromDate=31/02/2026&z_FromDate=%3E%3D").Body
