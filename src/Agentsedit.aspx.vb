@@ -1174,7 +1174,7 @@ Partial Public Class Agentsedit
                 Agents.GoogleMap.SetDbValue(rsnew, Agents.GoogleMap.CurrentValue, System.DBNull.Value, Agents.GoogleMap.ReadOnly)
 
                 ' Show
-                Agents.Show.SetDbValue(rsnew, If(Agents.Show.CurrentValue <> "" AndAlso Not IsDBNull(Agents.Show.CurrentValue), True, False), False, Agents.Show.ReadOnly)
+                Agents.Show.SetDbValue(rsnew, ew_ConvertToBool(Agents.Show.CurrentValue), False, Agents.Show.ReadOnly)
 
                 ' UserID_Edit
                 Agents.UserID_Edit.DbValue = CurrentUserID()

@@ -580,6 +580,7 @@ Partial Public Class ApplicationServiceslist
                         Return True
                     End If
                 End If
+                Return False
             Else
                 OldRecordset = Nothing
             End If

@@ -456,7 +456,7 @@ Partial Public Class CompanyApplicationServiceslist
                 ' filter.
                 If ew_Empty(sSrchAdvanced) Then ResetAdvancedSearchParms()
                 CompanyApplicationServices.SearchWhere = SearchWhere ' Save to Session
-                If RestoreSearch Then
+                If Not RestoreSearch Then
                     StartRec = 1 ' Reset start record counter
                     CompanyApplicationServices.StartRecordNumber = StartRec
                 End If
@@ -683,8 +683,8 @@ Partial Public Class CompanyApplicationServiceslist
             If ew_NotEmpty(CompanyApplicationServices.Date_Add.AdvancedSearch.SearchValue) Then bRestore = False
             If ew_NotEmpty(CompanyApplicationServices.UserID_Edit.AdvancedSearch.SearchValue) Then bRestore = False
             If ew_NotEmpty(CompanyApplicationServices.Date_Edit.AdvancedSearch.SearchValue) Then bRestore = False
-            ' Page_Main uses this flag to move back to the first record when the criteria came
-            ' from Session.
+            ' Page_Main uses this flag to move back to the first record when the criteria are
+            ' new, not restored from Session.
             RestoreSearch = bRestore
             If bRestore Then
 
@@ -851,9 +851,8 @@ Partial Public Class CompanyApplicationServiceslist
             ' "detail_CompanyApplicationServices_Archive"
             oList = ListOptions.Add("detail_CompanyApplicationServices_Archive")
             oList.CssStyle = "white-space: nowrap;"
-            ' Visibility here is tested against the table itself, while RenderListOptions fills
-            ' the body only when the archive table may be listed.
-            oList.Visible = Security.AllowList("CompanyApplicationServices")
+            ' Shown, as RenderListOptions fills it, only when the archive table may be listed.
+            oList.Visible = Security.AllowList("CompanyApplicationServices_Archive")
             oList.OnLeft = False
 
             ' Call ListOptions_Load event
@@ -1118,6 +1117,7 @@ Partial Public Class CompanyApplicationServiceslist
                     LoadRowValues(OldRecordset)
                     Return True
                 End If
+                Return False
             Else
                 OldRecordset = Nothing
             End If

@@ -841,8 +841,8 @@ Partial Public Class UploadFilesedit
             ' Call Row Updating event
             Dim bUpdateRow As Boolean = UploadFiles.Row_Updating(rsold, rs)
             If bUpdateRow Then
-                ' Files are written, and the old one deleted, before the database update runs, so
-                ' a failed update further down does not bring the previous file back.
+                ' Files are written before the database update runs; the old one is deleted only
+                ' after the update succeeds, so the record never names a deleted file.
                 If Not IsDBNull(UploadFiles.zUpload.Upload.Value) Then
                     If ew_SameText(UploadFiles.zUpload.Upload.FileName, UploadFiles.zUpload.Upload.DbValue) Then ' Replace
                         UploadFiles.zUpload.Upload.SaveToFile(UploadFiles.zUpload.UploadPath, rs("Upload"), True)
@@ -853,9 +853,6 @@ Partial Public Class UploadFilesedit
                     Else
                         UploadFiles.zUpload.Upload.SaveToFile(UploadFiles.zUpload.UploadPath, rs("Upload"), False)
                     End If
-                End If
-                If UploadFiles.zUpload.Upload.Action = "2" OrElse UploadFiles.zUpload.Upload.Action = "3" Then ' Replace / Remove
-                    If ew_NotEmpty(UploadFiles.zUpload.Upload.DbValue) Then ew_DeleteFile(ew_UploadPathEx(True, UploadFiles.zUpload.UploadPath) & UploadFiles.zUpload.Upload.DbValue)
                 End If
 
                 ' Update current values
@@ -872,6 +869,9 @@ Partial Public Class UploadFilesedit
                     FailureMessage = ex.Message
                     Return False
                 End Try
+                If EditRowOk AndAlso (UploadFiles.zUpload.Upload.Action = "2" OrElse UploadFiles.zUpload.Upload.Action = "3") Then ' Replace / Remove
+                    If ew_NotEmpty(UploadFiles.zUpload.Upload.DbValue) Then ew_DeleteFile(ew_UploadPathEx(True, UploadFiles.zUpload.UploadPath) & UploadFiles.zUpload.Upload.DbValue)
+                End If
             Else
                 ' The Row_Updating cancel text is shown once and then cleared.
                 If UploadFiles.CancelMessage <> "" Then

@@ -724,6 +724,7 @@ Partial Public Class WebsiteInfolist
                     LoadRowValues(OldRecordset)
                     Return True
                 End If
+                Return False
             Else
                 OldRecordset = Nothing
             End If

@@ -584,7 +584,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Public ReadOnly Property ListViewValue() As String
             Get
                 Dim sVal As String = Convert.ToString(ViewValue)
-                Return IIf(sVal.Trim() <> "", sVal, "&nbsp;")
+                Return IIf(sVal.Trim() <> "", ew_HtmlEncode(sVal), "&nbsp;")
             End Get
         End Property
 

@@ -75,6 +75,8 @@ Public Class JobTests
         Dim row = Site.Row("SELECT * FROM Agents WHERE AgentID = @p0", id)
         Assert.Equal({"Agent Two", "3", "555", "a@b.com", "1"}, {row("AgentName_Unused"), row("CountryID"), row("Phone"), row("Email"), row("UserID_Edit")}.Select(Function(v) Convert.ToString(v)))
         Assert.InRange(Convert.ToDateTime(row("Date_Edit")), Now.AddMinutes(-2), Now.AddMinutes(1))
+        w.Post("Agentsedit.aspx", post.Replace("x_Show=1", "x_Show=0") & "Agent+Two")
+        Assert.Equal(0, CInt(Site.Exec("SELECT Show FROM Agents WHERE AgentID = @p0", id)))
 
         Assert.Contains("Please enter required field - Agent Name", w.Post("Agentsedit.aspx", post.Replace("x_Phone=555", "x_Phone=777")).Body)
         Assert.Contains("Incorrect integer - Agent ID", w.Post("Agentsedit.aspx", post.Replace("x_AgentID=" & id, "x_AgentID=x") & "Agent+Three").Body)
@@ -147,6 +149,9 @@ Public Class JobTests
         Dim html As String = w.Get(list & "?cmd=search&z_CompanyID=%3D&x_CompanyID=1" & dates).Body
         Assert.Equal(1, Total(html))
         Assert.Contains("<div>01/05/2026</div>", html)
+        ' A stored name is shown as text, in the panel's list and in the cells
+        Assert.Matches(">\s*Alpha &amp; &lt;b&gt;Co&lt;/b&gt;\s*</option>", html)
+        Assert.Contains("<div>Alpha &amp; &lt;b&gt;Co&lt;/b&gt;</div>", html)
         html = w.Get(list).Body
         Assert.Equal(1, Total(html))
         Assert.Contains("name=""x_FromDate"" id=""x_FromDate"" value=""15/02/2026""", html)
@@ -172,6 +177,18 @@ Public Class JobTests
         Finally
             Site.Exec("DELETE FROM ApplicationServices WHERE ServiceName IN ('Hotel search', 'Invoices')")
         End Try
+
+        ' A kept search keeps its page; a new search opens on its first record
+        w.Get(list & "?cmd=search&x_FromDate=01/01/2026&z_FromDate=%3E%3D&RecPerPage=1")
+        w.Get(list & "?start=3")
+        Assert.Contains("Records&nbsp;3&nbsp;to", w.Get(list).Body)
+        Assert.Contains("Records&nbsp;1&nbsp;to", w.Get(list & "?z_CompanyID=%3D&x_CompanyID=1").Body)
+
+        ' No archive detail column for a user who may not list the archive
+        Site.AddUser("casuser", 14, "CompanyApplicationServices", 8)
+        Dim u As New Web
+        u.Login("casuser", "pw")
+        Assert.DoesNotContain("<td style=""white-space: nowrap;""></td>", u.Get(list).Body)
     End Sub
 
     <Fact>

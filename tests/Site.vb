@@ -33,7 +33,7 @@ Public Class Site
         Loop
         ' Look-up rows that the tests share: countries 1-3 (2 inactive), companies 1-2, applications 1-2
         Exec("INSERT INTO Country (Name_Unused, IsActiveWebsite) VALUES ('Egypt', 1), ('France', 0), ('Jordan', 1)")
-        Exec("INSERT INTO Company (Name_Unused) VALUES ('Alpha Co'), ('Beta Co')")
+        Exec("INSERT INTO Company (Name_Unused) VALUES ('Alpha & <b>Co</b>'), ('Beta Co')")
         Exec("INSERT INTO Application (ApplicationName) VALUES ('Booking'), ('Accounting')")
     End Sub
 

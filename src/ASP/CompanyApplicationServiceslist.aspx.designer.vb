@@ -93,7 +93,7 @@ alwrk = CompanyApplicationServices.CompanyID.EditValue
         __w.Write("""")
         __w.Write(selwrk)
         __w.Write(">" & vbCrLf & "")
-        __w.Write(odwrk(1))
+        __w.Write(ew_HtmlEncode(odwrk(1)))
         __w.Write("" & vbCrLf & "</option>" & vbCrLf & "")
     Next rswrkcnt6
 End If
@@ -122,7 +122,7 @@ alwrk = CompanyApplicationServices.ApplicationID.EditValue
         __w.Write("""")
         __w.Write(selwrk)
         __w.Write(">" & vbCrLf & "")
-        __w.Write(odwrk(1))
+        __w.Write(ew_HtmlEncode(odwrk(1)))
         __w.Write("" & vbCrLf & "</option>" & vbCrLf & "")
     Next rswrkcnt6
 End If
@@ -157,7 +157,7 @@ alwrk = CompanyApplicationServices.ApplicationServiceID.EditValue
         __w.Write("""")
         __w.Write(selwrk)
         __w.Write(">" & vbCrLf & "")
-        __w.Write(odwrk(1))
+        __w.Write(ew_HtmlEncode(odwrk(1)))
         __w.Write("" & vbCrLf & "</option>" & vbCrLf & "")
     Next rswrkcnt6
 End If
