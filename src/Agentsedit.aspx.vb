@@ -423,7 +423,7 @@ Partial Public Class Agentsedit
             End Select
 
             ' Render the record
-            Agents.RowType = 3 ' Render as Edit
+            Agents.RowType = EW_ROWTYPE_EDIT ' Render as Edit
             Agents.ResetAttrs()
             RenderRow()
         End Sub
@@ -616,7 +616,7 @@ Partial Public Class Agentsedit
             ' Render row
             '
 
-            If (Agents.RowType = 1) Then ' View row
+            If (Agents.RowType = EW_ROWTYPE_VIEW) Then ' View row
 
                 ' AgentID
                 Agents.AgentID.ViewValue = Agents.AgentID.CurrentValue
@@ -877,7 +877,7 @@ Partial Public Class Agentsedit
                 Agents.Date_Edit.LinkCustomAttributes = ""
                 Agents.Date_Edit.HrefValue = ""
                 Agents.Date_Edit.TooltipValue = ""
-            ElseIf (Agents.RowType = 3) Then ' Edit row
+            ElseIf (Agents.RowType = EW_ROWTYPE_EDIT) Then ' Edit row
 
                 ' AgentID
                 Agents.AgentID.EditCustomAttributes = ""
@@ -1044,14 +1044,14 @@ Partial Public Class Agentsedit
                 Agents.Date_Edit.HrefValue = ""
             End If
             ' Field titles are set up only for add, edit and search rows.
-            If (Agents.RowType = 2 _
-                    OrElse Agents.RowType = 3 _
-                    OrElse Agents.RowType = 4) Then ' Add/Edit/Search row
+            If (Agents.RowType = EW_ROWTYPE_ADD _
+                    OrElse Agents.RowType = EW_ROWTYPE_EDIT _
+                    OrElse Agents.RowType = EW_ROWTYPE_SEARCH) Then ' Add/Edit/Search row
                 Agents.SetupFieldTitles()
             End If
 
             ' Call Row Rendered event
-            If (Agents.RowType <> 6) Then
+            If (Agents.RowType <> EW_ROWTYPE_AGGREGATEINIT) Then
                 Agents.Row_Rendered()
             End If
         End Sub

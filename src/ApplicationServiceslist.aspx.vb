@@ -603,7 +603,7 @@ Partial Public Class ApplicationServiceslist
             ApplicationServices.Row_Rendering()
 
             ' View row
-            If (ApplicationServices.RowType = 1) Then ' View row
+            If (ApplicationServices.RowType = EW_ROWTYPE_VIEW) Then ' View row
 
                 ' ApplicationID
                 If (ew_NotEmpty(ApplicationServices.ApplicationID.CurrentValue)) Then
@@ -648,7 +648,7 @@ Partial Public Class ApplicationServiceslist
             End If
 
             ' Call Row Rendered event (not for aggregate init rows)
-            If (ApplicationServices.RowType <> 6) Then
+            If (ApplicationServices.RowType <> EW_ROWTYPE_AGGREGATEINIT) Then
                 ApplicationServices.Row_Rendered()
             End If
         End Sub

@@ -520,7 +520,7 @@ Partial Public Class ClientCompanylist
             ClientCompany.Row_Rendering()
 
             ' View row
-            If (ClientCompany.RowType = 1) Then ' View row
+            If (ClientCompany.RowType = EW_ROWTYPE_VIEW) Then ' View row
 
                 ' ClientID
                 ClientCompany.ClientID.ViewValue = ClientCompany.ClientID.CurrentValue
@@ -574,7 +574,7 @@ Partial Public Class ClientCompanylist
             End If
 
             ' Call Row Rendered event (not for aggregate init rows)
-            If (ClientCompany.RowType <> 6) Then
+            If (ClientCompany.RowType <> EW_ROWTYPE_AGGREGATEINIT) Then
                 ClientCompany.Row_Rendered()
             End If
         End Sub

@@ -613,11 +613,11 @@ Partial Public Class CompanyApplicationServiceslist
 
         ' Convert search value
         Function ConvertSearchValue(ByRef Fld As cField, ByVal FldVal As String) As String
-            If Fld.FldDataType = 4 Then
+            If Fld.FldDataType = EW_DATATYPE_BOOLEAN Then
                 ' For type 4 fields, "1", "y" or "t" in any case become "1", and any other
                 ' non-empty text becomes "0". For example "Yes" gives "1" and "no" gives "0".
                 If ew_NotEmpty(FldVal) Then FldVal = IIf(FldVal = "1" OrElse ew_SameText(FldVal, "y") OrElse ew_SameText(FldVal, "t"), "1", "0")
-            ElseIf Fld.FldDataType = 2 Then
+            ElseIf Fld.FldDataType = EW_DATATYPE_DATE Then
                 ' Type 2 values are turned back from the field's display format before use in SQL.
                 If ew_NotEmpty(FldVal) Then FldVal = ew_UnformatDateTime(FldVal, Fld.FldDateTimeFormat)
             End If
@@ -1138,7 +1138,7 @@ Partial Public Class CompanyApplicationServiceslist
             ' Call Row_Rendering event
             CompanyApplicationServices.Row_Rendering()
 
-            If CompanyApplicationServices.RowType = 1 Then ' View row
+            If CompanyApplicationServices.RowType = EW_ROWTYPE_VIEW Then ' View row
 
                 ' CompanyID
                 If ew_NotEmpty(CompanyApplicationServices.CompanyID.CurrentValue) Then
@@ -1382,7 +1382,7 @@ Partial Public Class CompanyApplicationServiceslist
                 CompanyApplicationServices.zEmail.HrefValue = ""
                 CompanyApplicationServices.zEmail.TooltipValue = ""
 
-            ElseIf CompanyApplicationServices.RowType = 4 Then ' Search row
+            ElseIf CompanyApplicationServices.RowType = EW_ROWTYPE_SEARCH Then ' Search row
 
                 ' CompanyID
                 CompanyApplicationServices.CompanyID.EditCustomAttributes = ""
@@ -1500,14 +1500,14 @@ Partial Public Class CompanyApplicationServiceslist
                 ' The saved search text is HTML-encoded before it is put back into the search box.
                 CompanyApplicationServices.zEmail.EditValue = ew_HtmlEncode(CompanyApplicationServices.zEmail.AdvancedSearch.SearchValue)
             End If
-            If CompanyApplicationServices.RowType = 2 OrElse _
-                 CompanyApplicationServices.RowType = 3 OrElse _
-                 CompanyApplicationServices.RowType = 4 Then ' Add / Edit / Search row
+            If CompanyApplicationServices.RowType = EW_ROWTYPE_ADD OrElse _
+                 CompanyApplicationServices.RowType = EW_ROWTYPE_EDIT OrElse _
+                 CompanyApplicationServices.RowType = EW_ROWTYPE_SEARCH Then ' Add / Edit / Search row
                 CompanyApplicationServices.SetupFieldTitles()
             End If
 
             ' Call Row Rendered event
-            If CompanyApplicationServices.RowType <> 6 Then
+            If CompanyApplicationServices.RowType <> EW_ROWTYPE_AGGREGATEINIT Then
                 CompanyApplicationServices.Row_Rendered()
             End If
         End Sub

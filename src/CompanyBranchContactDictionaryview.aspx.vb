@@ -198,7 +198,7 @@ Partial Public Class CompanyBranchContactDictionaryview
             End If
 
             ' Render the record
-            CompanyBranchContactDictionary.RowType = 1 ' View row
+            CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW ' View row
             CompanyBranchContactDictionary.ResetAttrs()
             RenderRow()
         End Sub
@@ -270,7 +270,7 @@ Partial Public Class CompanyBranchContactDictionaryview
             CompanyBranchContactDictionary.Row_Rendering()
 
             ' View row
-            If (CompanyBranchContactDictionary.RowType = 1) Then ' View row
+            If (CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW) Then ' View row
 
                 ' BranchID
                 CompanyBranchContactDictionary.BranchID.ViewValue = CompanyBranchContactDictionary.BranchID.CurrentValue
@@ -320,7 +320,7 @@ Partial Public Class CompanyBranchContactDictionaryview
             End If
 
             ' Call Row Rendered event (not for aggregate init rows)
-            If (CompanyBranchContactDictionary.RowType <> 6) Then
+            If (CompanyBranchContactDictionary.RowType <> EW_ROWTYPE_AGGREGATEINIT) Then
                 CompanyBranchContactDictionary.Row_Rendered()
             End If
         End Sub

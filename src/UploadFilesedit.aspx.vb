@@ -354,7 +354,7 @@ Partial Public Class UploadFilesedit
             End Select
 
             ' Render the record
-            UploadFiles.RowType = 3 ' Render as Edit
+            UploadFiles.RowType = EW_ROWTYPE_EDIT ' Render as Edit
             UploadFiles.ResetAttrs()
             RenderRow()
         End Sub
@@ -498,7 +498,7 @@ Partial Public Class UploadFilesedit
             ' Call Row_Rendering event
             UploadFiles.Row_Rendering()
 
-            If UploadFiles.RowType = 1 Then ' View row
+            If UploadFiles.RowType = EW_ROWTYPE_VIEW Then ' View row
 
                 ' UploadID
                 UploadFiles.UploadID.ViewValue = UploadFiles.UploadID.CurrentValue
@@ -649,7 +649,7 @@ Partial Public Class UploadFilesedit
                 UploadFiles.Date_Edit.LinkCustomAttributes = ""
                 UploadFiles.Date_Edit.HrefValue = ""
                 UploadFiles.Date_Edit.TooltipValue = ""
-            ElseIf UploadFiles.RowType = 3 Then ' Edit row
+            ElseIf UploadFiles.RowType = EW_ROWTYPE_EDIT Then ' Edit row
 
                 ' CompanyID
                 UploadFiles.CompanyID.EditCustomAttributes = "class='Company'"
@@ -720,12 +720,12 @@ Partial Public Class UploadFilesedit
                 UploadFiles.Date_Edit.HrefValue = ""
             End If
             ' Field titles are set only for Add, Edit and Search rows.
-            If UploadFiles.RowType = 2 OrElse UploadFiles.RowType = 3 OrElse UploadFiles.RowType = 4 Then ' Add / Edit / Search row
+            If UploadFiles.RowType = EW_ROWTYPE_ADD OrElse UploadFiles.RowType = EW_ROWTYPE_EDIT OrElse UploadFiles.RowType = EW_ROWTYPE_SEARCH Then ' Add / Edit / Search row
                 UploadFiles.SetupFieldTitles()
             End If
 
             ' Call Row Rendered event
-            If UploadFiles.RowType <> 6 Then
+            If UploadFiles.RowType <> EW_ROWTYPE_AGGREGATEINIT Then
                 UploadFiles.Row_Rendered()
             End If
         End Sub

@@ -744,7 +744,7 @@ Partial Public Class WebsiteInfolist
             WebsiteInfo.Row_Rendering()
 
             '  Common render codes
-            If WebsiteInfo.RowType = 1 Then  ' View row
+            If WebsiteInfo.RowType = EW_ROWTYPE_VIEW Then  ' View row
 
                 ' WebsiteName_AR
                 WebsiteInfo.WebsiteName_AR.ViewValue = WebsiteInfo.WebsiteName_AR.CurrentValue
@@ -842,7 +842,7 @@ Partial Public Class WebsiteInfolist
             End If
 
             ' Call Row Rendered event
-            If WebsiteInfo.RowType <> 6 Then
+            If WebsiteInfo.RowType <> EW_ROWTYPE_AGGREGATEINIT Then
                 WebsiteInfo.Row_Rendered()
             End If
         End Sub

@@ -314,7 +314,7 @@ Public Class ApplicationServiceslist
             ' The row type is set and attributes are reset before this RenderRow call, so per-row
             ' values start from a known state. RowCnt is then zeroed so row numbering starts at 1
             ' for this page.
-            ApplicationServices.RowType = 6
+            ApplicationServices.RowType = EW_ROWTYPE_AGGREGATEINIT
             ApplicationServices.ResetAttrs()
             ApplicationServices_list.RenderRow()
             ApplicationServices_list.RowCnt = 0
@@ -340,7 +340,7 @@ Public Class ApplicationServiceslist
                     If ApplicationServices.CurrentAction <> "gridadd" Then
                         ApplicationServices_list.LoadRowValues(ApplicationServices_list.Recordset)
                     End If
-                    ApplicationServices.RowType = 1
+                    ApplicationServices.RowType = EW_ROWTYPE_VIEW
                     ' The mouse and click handlers are set before RenderRow runs for this row, and
                     ' RowAttributes below reads them back.
                     ew_SetAttr(ApplicationServices.RowAttrs, New String(,) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})

@@ -270,7 +270,7 @@ Namespace ASP
                 ElseIf Not ClientCompany.AllowAddDeleteRow AndAlso ClientCompany_list.StopRec = 0 Then
                     ClientCompany_list.StopRec = ClientCompany.GridAddRowCount
                 End If
-                ClientCompany.RowType = 6
+                ClientCompany.RowType = EW_ROWTYPE_AGGREGATEINIT
                 ClientCompany.ResetAttrs()
                 ClientCompany_list.RenderRow()
                 ClientCompany_list.RowCnt = 0
@@ -286,7 +286,7 @@ Namespace ASP
                         If ClientCompany.CurrentAction <> "gridadd" Then
                             ClientCompany_list.LoadRowValues(ClientCompany_list.Recordset)
                         End If
-                        ClientCompany.RowType = 1
+                        ClientCompany.RowType = EW_ROWTYPE_VIEW
                         AspNetMaker9_Travel_System_Centralized.ew_SetAttr(ClientCompany.RowAttrs, New String(,) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})
                         ClientCompany_list.RenderRow()
                         ClientCompany_list.RenderListOptions()

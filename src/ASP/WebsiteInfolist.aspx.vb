@@ -98,7 +98,7 @@ Public Class WebsiteInfolist
             ElseIf Not WebsiteInfo.AllowAddDeleteRow AndAlso WebsiteInfo_list.StopRec = 0 Then
                 WebsiteInfo_list.StopRec = WebsiteInfo.GridAddRowCount
             End If
-            WebsiteInfo.RowType = 6
+            WebsiteInfo.RowType = EW_ROWTYPE_AGGREGATEINIT
             WebsiteInfo.ResetAttrs()
             WebsiteInfo_list.RenderRow()
             WebsiteInfo_list.RowCnt = 0
@@ -111,7 +111,7 @@ Public Class WebsiteInfolist
                     WebsiteInfo.ResetAttrs()
                     WebsiteInfo.CssClass = ""
                     If WebsiteInfo.CurrentAction <> "gridadd" Then WebsiteInfo_list.LoadRowValues(WebsiteInfo_list.Recordset)
-                    WebsiteInfo.RowType = 1
+                    WebsiteInfo.RowType = EW_ROWTYPE_VIEW
                     ew_SetAttr(WebsiteInfo.RowAttrs, New String(,) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})
                     WebsiteInfo_list.RenderRow()
                     WebsiteInfo_list.RenderListOptions()
