@@ -133,11 +133,11 @@ Partial Public Class Agentsedit
                 ew_Write("<p class=""ewMessage"">" & sMessage & "</p>")
                 ew_Session("Travel_System_Centralized_Message") = "" ' Clear message in Session
             End If
-            Dim sWarningMessage As String = SuccessMessage
-            Message_Showing(sWarningMessage, "success")
-            If ew_NotEmpty(sWarningMessage) Then
+            Dim sSuccessMessage As String = SuccessMessage
+            Message_Showing(sSuccessMessage, "success")
+            If ew_NotEmpty(sSuccessMessage) Then
                 ' Message in Session, display
-                ew_Write("<p class=""ewSuccessMessage"">" & sWarningMessage & "</p>")
+                ew_Write("<p class=""ewSuccessMessage"">" & sSuccessMessage & "</p>")
                 ew_Session("Travel_System_Centralized_Success_Message") = "" ' Clear message in Session
             End If
             Dim sErrorMessage As String = FailureMessage

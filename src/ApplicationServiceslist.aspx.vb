@@ -511,7 +511,7 @@ Partial Public Class ApplicationServiceslist
         ' Load row based on key values
         '
         Public Function LoadRow() As Boolean
-            Dim row As SqlDataReader = Nothing
+            Dim dr As SqlDataReader = Nothing
             Dim sFilter As String = ApplicationServices.KeyFilter
 
             ' Call Row Selecting event
@@ -523,11 +523,11 @@ Partial Public Class ApplicationServiceslist
             ' Any exception counts as "row not found". Finally closes the temporary reader on
             ' every path, including both early returns.
             Try
-                row = Conn.GetTempDataReader(sSql)
-                If Not row.Read() Then
+                dr = Conn.GetTempDataReader(sSql)
+                If Not dr.Read() Then
                     Return False
                 End If
-                LoadRowValues(row) ' Load row values
+                LoadRowValues(dr) ' Load row values
             Catch
                 Return False
             Finally
@@ -902,14 +902,14 @@ Partial Public Class ApplicationServiceslist
             ' request without a matching token is not treated as a page request. Without a token,
             ' every request counts.
             If ApplicationServices.UseTokenInUrl Then
-                Dim isPost As Boolean = False
+                Dim bPageRequest As Boolean = False
                 If ObjForm IsNot Nothing Then
-                    isPost = ApplicationServices.TableVar = ObjForm.GetValue("t")
+                    bPageRequest = ApplicationServices.TableVar = ObjForm.GetValue("t")
                 End If
                 If ew_Get("t") <> "" Then
-                    isPost = ApplicationServices.TableVar = ew_Get("t")
+                    bPageRequest = ApplicationServices.TableVar = ew_Get("t")
                 End If
-                Return isPost
+                Return bPageRequest
             Else
                 Return True
             End If

@@ -465,7 +465,7 @@ Partial Public Class ClientCompanylist
         ' Load row based on key values
         '
         Public Function LoadRow() As Boolean
-            Dim row As SqlDataReader = Nothing
+            Dim dr As SqlDataReader = Nothing
             Dim sFilter As String = ClientCompany.KeyFilter
 
             ' Call Row Selecting event
@@ -476,11 +476,11 @@ Partial Public Class ClientCompanylist
             Dim sSql As String = ClientCompany.SQL
             ' Any exception counts as no row; Finally closes the temporary reader on every path.
             Try
-                row = Conn.GetTempDataReader(sSql)
-                If Not row.Read() Then
+                dr = Conn.GetTempDataReader(sSql)
+                If Not dr.Read() Then
                     Return False
                 End If
-                LoadRowValues(row) ' Load row values
+                LoadRowValues(dr) ' Load row values
             Catch
                 Return False
             Finally
@@ -744,14 +744,14 @@ Partial Public Class ClientCompanylist
             ' With a token in the URL, a "t" in the query string overrides the posted "t"; without
             ' a token every request counts.
             If ClientCompany.UseTokenInUrl Then
-                Dim isPost As Boolean = False
+                Dim bPageRequest As Boolean = False
                 If ObjForm IsNot Nothing Then
-                    isPost = ClientCompany.TableVar = ObjForm.GetValue("t")
+                    bPageRequest = ClientCompany.TableVar = ObjForm.GetValue("t")
                 End If
                 If ew_Get("t") <> "" Then
-                    isPost = ClientCompany.TableVar = ew_Get("t")
+                    bPageRequest = ClientCompany.TableVar = ew_Get("t")
                 End If
-                Return isPost
+                Return bPageRequest
             Else
                 Return True
             End If

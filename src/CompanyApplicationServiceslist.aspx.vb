@@ -89,7 +89,7 @@ Partial Public Class CompanyApplicationServiceslist
 
         ' Show message
         Sub ShowMessage()
-            Dim sHtml As String
+            Dim sErrorMessage As String
             ' Each message is passed to Message_Showing before the empty check, so the handler can
             ' change or blank it. A message is cleared from Session only once it has been written,
             ' so each one is shown once.
@@ -106,10 +106,10 @@ Partial Public Class CompanyApplicationServiceslist
                 ew_Write("<p class=""ewSuccessMessage"">" & sSuccessMessage & "</p>")
                 ew_Session("Travel_System_Centralized_Success_Message") = "" ' Clear message in Session
             End If
-            sHtml = FailureMessage
-            Message_Showing(sHtml, "failure")
-            If ew_NotEmpty(sHtml) Then ' Message in Session, display
-                ew_Write("<p class=""ewErrorMessage"">" & sHtml & "</p>")
+            sErrorMessage = FailureMessage
+            Message_Showing(sErrorMessage, "failure")
+            If ew_NotEmpty(sErrorMessage) Then ' Message in Session, display
+                ew_Write("<p class=""ewErrorMessage"">" & sErrorMessage & "</p>")
                 ew_Session("Travel_System_Centralized_Failure_Message") = "" ' Clear message in Session
             End If
         End Sub
@@ -828,32 +828,32 @@ Partial Public Class CompanyApplicationServiceslist
 
         ' Set up list options
         Sub SetupListOptions()
-            Dim oList As cListOption
+            Dim oListOpt As cListOption
 
             ' "view"
-            oList = ListOptions.Add("view")
-            oList.CssStyle = "white-space: nowrap;"
-            oList.Visible = Security.CanView
-            oList.OnLeft = False
+            oListOpt = ListOptions.Add("view")
+            oListOpt.CssStyle = "white-space: nowrap;"
+            oListOpt.Visible = Security.CanView
+            oListOpt.OnLeft = False
 
             ' "edit"
-            oList = ListOptions.Add("edit")
-            oList.CssStyle = "white-space: nowrap;"
-            oList.Visible = Security.CanEdit
-            oList.OnLeft = False
+            oListOpt = ListOptions.Add("edit")
+            oListOpt.CssStyle = "white-space: nowrap;"
+            oListOpt.Visible = Security.CanEdit
+            oListOpt.OnLeft = False
 
             ' "delete"
-            oList = ListOptions.Add("delete")
-            oList.CssStyle = "white-space: nowrap;"
-            oList.Visible = Security.CanDelete
-            oList.OnLeft = False
+            oListOpt = ListOptions.Add("delete")
+            oListOpt.CssStyle = "white-space: nowrap;"
+            oListOpt.Visible = Security.CanDelete
+            oListOpt.OnLeft = False
 
             ' "detail_CompanyApplicationServices_Archive"
-            oList = ListOptions.Add("detail_CompanyApplicationServices_Archive")
-            oList.CssStyle = "white-space: nowrap;"
+            oListOpt = ListOptions.Add("detail_CompanyApplicationServices_Archive")
+            oListOpt.CssStyle = "white-space: nowrap;"
             ' Shown, as RenderListOptions fills it, only when the archive table may be listed.
-            oList.Visible = Security.AllowList("CompanyApplicationServices_Archive")
-            oList.OnLeft = False
+            oListOpt.Visible = Security.AllowList("CompanyApplicationServices_Archive")
+            oListOpt.OnLeft = False
 
             ' Call ListOptions_Load event
             ListOptions_Load()

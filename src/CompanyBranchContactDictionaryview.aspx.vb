@@ -207,7 +207,7 @@ Partial Public Class CompanyBranchContactDictionaryview
         ' Load row based on key values
         '
         Public Function LoadRow() As Boolean
-            Dim row As SqlDataReader = Nothing
+            Dim dr As SqlDataReader = Nothing
             Dim sFilter As String = CompanyBranchContactDictionary.KeyFilter
 
             ' Call Row Selecting event
@@ -218,11 +218,11 @@ Partial Public Class CompanyBranchContactDictionaryview
             Dim sSql As String = CompanyBranchContactDictionary.SQL
             ' Any exception counts as no row; Finally closes the temporary reader on every path.
             Try
-                row = Conn.GetTempDataReader(sSql)
-                If Not row.Read() Then
+                dr = Conn.GetTempDataReader(sSql)
+                If Not dr.Read() Then
                     Return False
                 End If
-                LoadRowValues(row) ' Load row values
+                LoadRowValues(dr) ' Load row values
             Catch
                 Return False
             Finally

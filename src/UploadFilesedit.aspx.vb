@@ -363,20 +363,20 @@ Partial Public Class UploadFilesedit
         ' Get upload files
         '
         Sub GetUploadFiles()
-            Dim blupd As Boolean
+            Dim bConfirmPage As Boolean
 
             ' Get upload data
             Dim idx As Integer = ObjForm.Index
             ' a_confirm is always read from the first form index, and the caller's index is put
             ' back before the upload object takes it.
             ObjForm.Index = 0
-            blupd = ew_NotEmpty(ObjForm.GetValue("a_confirm"))
+            bConfirmPage = ew_NotEmpty(ObjForm.GetValue("a_confirm"))
             ObjForm.Index = idx
             UploadFiles.zUpload.Upload.Index = ObjForm.Index
             ' The stored file name is restored from Session first. On a confirm post the uploaded
             ' file also comes from Session rather than from the request.
             UploadFiles.zUpload.Upload.RestoreDbFromSession()
-            If blupd Then
+            If bConfirmPage Then
                 UploadFiles.zUpload.Upload.RestoreFromSession()
             Else
                 UploadFiles.zUpload.Upload.SetForm(ObjForm)

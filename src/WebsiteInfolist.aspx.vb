@@ -286,7 +286,7 @@ Partial Public Class WebsiteInfolist
         ' Initialize page object when first called
         '
         Public Sub Page_Init()
-            Dim sCharset As String, iStartCnt As Integer
+            Dim sCharset As String, iGridAddRowCount As Integer
 
             ' Security
             Security = New cAdvancedSecurity(Me)
@@ -325,10 +325,10 @@ Partial Public Class WebsiteInfolist
             gsExport = WebsiteInfo.Export ' Get export parameter, used in header
             gsExportFile = WebsiteInfo.TableVar ' Get export file, used in header
             sCharset = IIf(ew_NotEmpty("utf-8"), ";charset=utf-8", "")
-            iStartCnt = ew_ConvertToInt(ew_Get("gridaddcnt"))
+            iGridAddRowCount = ew_ConvertToInt(ew_Get("gridaddcnt"))
             ' A grid-add row count is only taken when it is positive. Zero or non-numeric input
             ' leaves the table's default.
-            If iStartCnt > 0 Then WebsiteInfo.GridAddRowCount = iStartCnt
+            If iGridAddRowCount > 0 Then WebsiteInfo.GridAddRowCount = iGridAddRowCount
 
             ' List options
             SetupListOptions()
@@ -677,45 +677,45 @@ Partial Public Class WebsiteInfolist
             ' A Nothing reader leaves the field values as they were. The Row_Selected event sees
             ' the row before the values are copied into the fields.
             If dr Is Nothing Then Exit Sub
-            Dim dw As System.Collections.Specialized.OrderedDictionary = Conn.GetRow(dr)
+            Dim row As System.Collections.Specialized.OrderedDictionary = Conn.GetRow(dr)
 
             ' Call Row Selected event
-            WebsiteInfo.Row_Selected(dw)
-            WebsiteInfo.WebsiteInfoID.DbValue = dw("WebsiteInfoID")
-            WebsiteInfo.WebsiteName_AR.DbValue = dw("WebsiteName_AR")
-            WebsiteInfo.WebsiteName_EN.DbValue = dw("WebsiteName_EN")
-            WebsiteInfo.AddressAR.DbValue = dw("AddressAR")
-            WebsiteInfo.AddressEN.DbValue = dw("AddressEN")
-            WebsiteInfo.Hotline.DbValue = dw("Hotline")
-            WebsiteInfo.Mobile.DbValue = dw("Mobile")
-            WebsiteInfo.Phone.DbValue = dw("Phone")
-            WebsiteInfo.Logo.Upload.DbValue = dw("Logo")
-            WebsiteInfo.Domain.DbValue = dw("Domain")
-            WebsiteInfo.BCC_Emails.DbValue = dw("BCC_Emails")
-            WebsiteInfo.Sender_Email.DbValue = dw("Sender_Email")
-            WebsiteInfo.AboutMailEn.DbValue = dw("AboutMailEn")
-            WebsiteInfo.AboutMailAr.DbValue = dw("AboutMailAr")
-            WebsiteInfo.Map.DbValue = dw("Map")
-            WebsiteInfo.FacebookBlugen.DbValue = dw("FacebookBlugen")
-            WebsiteInfo.UserID_Add.DbValue = dw("UserID_Add")
-            WebsiteInfo.Date_Add.DbValue = dw("Date_Add")
-            WebsiteInfo.UserID_Edit.DbValue = dw("UserID_Edit")
-            WebsiteInfo.Date_Edit.DbValue = dw("Date_Edit")
+            WebsiteInfo.Row_Selected(row)
+            WebsiteInfo.WebsiteInfoID.DbValue = row("WebsiteInfoID")
+            WebsiteInfo.WebsiteName_AR.DbValue = row("WebsiteName_AR")
+            WebsiteInfo.WebsiteName_EN.DbValue = row("WebsiteName_EN")
+            WebsiteInfo.AddressAR.DbValue = row("AddressAR")
+            WebsiteInfo.AddressEN.DbValue = row("AddressEN")
+            WebsiteInfo.Hotline.DbValue = row("Hotline")
+            WebsiteInfo.Mobile.DbValue = row("Mobile")
+            WebsiteInfo.Phone.DbValue = row("Phone")
+            WebsiteInfo.Logo.Upload.DbValue = row("Logo")
+            WebsiteInfo.Domain.DbValue = row("Domain")
+            WebsiteInfo.BCC_Emails.DbValue = row("BCC_Emails")
+            WebsiteInfo.Sender_Email.DbValue = row("Sender_Email")
+            WebsiteInfo.AboutMailEn.DbValue = row("AboutMailEn")
+            WebsiteInfo.AboutMailAr.DbValue = row("AboutMailAr")
+            WebsiteInfo.Map.DbValue = row("Map")
+            WebsiteInfo.FacebookBlugen.DbValue = row("FacebookBlugen")
+            WebsiteInfo.UserID_Add.DbValue = row("UserID_Add")
+            WebsiteInfo.Date_Add.DbValue = row("Date_Add")
+            WebsiteInfo.UserID_Edit.DbValue = row("UserID_Edit")
+            WebsiteInfo.Date_Edit.DbValue = row("Date_Edit")
         End Sub
 
         ' Load old record
         Public Function LoadOldRecord() As Boolean
             ' Load key based on filter
-            Dim loadByQuery As Boolean = True
+            Dim bValidKey As Boolean = True
             ' A key is read from the request only when one is given. Without a key there is no
             ' query and OldRecordset is cleared.
             If ew_NotEmpty(WebsiteInfo.GetKey("WebsiteInfoID")) Then
                 WebsiteInfo.WebsiteInfoID.CurrentValue = WebsiteInfo.GetKey("WebsiteInfoID")
             Else
-                loadByQuery = False
+                bValidKey = False
             End If
 
-            If loadByQuery Then
+            If bValidKey Then
                 ' Load row values
                 WebsiteInfo.CurrentFilter = WebsiteInfo.KeyFilter
                 Dim sSql As String = WebsiteInfo.SQL
@@ -728,7 +728,7 @@ Partial Public Class WebsiteInfolist
             Else
                 OldRecordset = Nothing
             End If
-            Return loadByQuery
+            Return bValidKey
         End Function
 
         ' Render row values based on field settings

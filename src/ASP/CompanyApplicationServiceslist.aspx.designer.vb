@@ -80,8 +80,8 @@ __w.Write(">" & vbCrLf & "")
 emptywrk = True
 If ew_IsArrayList(CompanyApplicationServices.CompanyID.EditValue) Then
 alwrk = CompanyApplicationServices.CompanyID.EditValue
-    For rswrkcnt6 As Integer = 0 To alwrk.Count - 1
-        odwrk = alwrk(rswrkcnt6)
+    For rswrkcnt As Integer = 0 To alwrk.Count - 1
+        odwrk = alwrk(rswrkcnt)
         If ew_SameStr(odwrk(0), CompanyApplicationServices.CompanyID.AdvancedSearch.SearchValue) Then
             selwrk = " selected=""selected"""
             emptywrk = false
@@ -95,7 +95,7 @@ alwrk = CompanyApplicationServices.CompanyID.EditValue
         __w.Write(">" & vbCrLf & "")
         __w.Write(ew_HtmlEncode(odwrk(1)))
         __w.Write("" & vbCrLf & "</option>" & vbCrLf & "")
-    Next rswrkcnt6
+    Next rswrkcnt
 End If
 __w.Write("" & vbCrLf & "</select>" & vbCrLf & "</span>" & vbCrLf & "		</span>" & vbCrLf & "</div>" & vbCrLf & "<div id=""xsr_2"" class=""ewCssTableRow"">" & vbCrLf & "	<span id=""xsc_ApplicationID"" class=""ewCssTableCell"">" & vbCrLf & "		<span class=""ewSearchCaption"">")
 __w.Write(CompanyApplicationServices.ApplicationID.FldCaption)
@@ -109,8 +109,8 @@ __w.Write(">" & vbCrLf & "")
 emptywrk = True
 If ew_IsArrayList(CompanyApplicationServices.ApplicationID.EditValue) Then
 alwrk = CompanyApplicationServices.ApplicationID.EditValue
-    For rswrkcnt6 As Integer = 0 To alwrk.Count - 1
-        odwrk = alwrk(rswrkcnt6)
+    For rswrkcnt As Integer = 0 To alwrk.Count - 1
+        odwrk = alwrk(rswrkcnt)
         If ew_SameStr(odwrk(0), CompanyApplicationServices.ApplicationID.AdvancedSearch.SearchValue) Then
             selwrk = " selected=""selected"""
             emptywrk = false
@@ -124,7 +124,7 @@ alwrk = CompanyApplicationServices.ApplicationID.EditValue
         __w.Write(">" & vbCrLf & "")
         __w.Write(ew_HtmlEncode(odwrk(1)))
         __w.Write("" & vbCrLf & "</option>" & vbCrLf & "")
-    Next rswrkcnt6
+    Next rswrkcnt
 End If
 __w.Write("" & vbCrLf & "</select>" & vbCrLf & "")
 sSqlWrk = "SELECT [ApplicationID], [ApplicationName], '' AS [Disp2Fld], '' AS [Disp3Fld], '' AS [Disp4Fld] FROM [dbo].[Application]"
@@ -144,8 +144,8 @@ __w.Write(">" & vbCrLf & "")
 emptywrk = True
 If ew_IsArrayList(CompanyApplicationServices.ApplicationServiceID.EditValue) Then
 alwrk = CompanyApplicationServices.ApplicationServiceID.EditValue
-    For rswrkcnt6 As Integer = 0 To alwrk.Count - 1
-        odwrk = alwrk(rswrkcnt6)
+    For rswrkcnt As Integer = 0 To alwrk.Count - 1
+        odwrk = alwrk(rswrkcnt)
         If ew_SameStr(odwrk(0), CompanyApplicationServices.ApplicationServiceID.AdvancedSearch.SearchValue) Then
             selwrk = " selected=""selected"""
             emptywrk = false
@@ -159,7 +159,7 @@ alwrk = CompanyApplicationServices.ApplicationServiceID.EditValue
         __w.Write(">" & vbCrLf & "")
         __w.Write(ew_HtmlEncode(odwrk(1)))
         __w.Write("" & vbCrLf & "</option>" & vbCrLf & "")
-    Next rswrkcnt6
+    Next rswrkcnt
 End If
 __w.Write("" & vbCrLf & "</select>" & vbCrLf & "")
 sSqlWrk = "SELECT [ApplicationServiceID], [ServiceName], '' AS [Disp2Fld], '' AS [Disp3Fld], '' AS [Disp4Fld] FROM [dbo].[ApplicationServices]"
