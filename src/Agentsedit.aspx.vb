@@ -1110,8 +1110,6 @@ Partial Public Class Agentsedit
             ' FailureMessage set.
             Dim bEditRow As Boolean = False
             Dim dr As SqlDataReader = Nothing
-            Dim dr2 As SqlDataReader = Nothing
-            dr = Nothing
             Dim row As System.Collections.Specialized.OrderedDictionary = Nothing
             Dim rsnew As New System.Collections.Specialized.OrderedDictionary
             Dim sFilter As String = Agents.KeyFilter

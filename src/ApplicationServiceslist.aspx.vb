@@ -154,8 +154,6 @@ Partial Public Class ApplicationServiceslist
             End If
             gsExport = ApplicationServices.Export ' Get export parameter, used in header
             gsExportFile = ApplicationServices.TableVar ' Get export file, used in header
-            Dim sExportFile As String
-            sExportFile = IIf(ew_NotEmpty("utf-8"), ";charset=utf-8", "")
 
             ' Get grid add count
             Dim gridaddcnt As Integer = ew_ConvertToInt(ew_Get("gridaddcnt"))
@@ -221,8 +219,6 @@ Partial Public Class ApplicationServiceslist
             DisplayRecs = 20
             RecRange = 10
             RecCnt = 0
-            Dim sSorted As String = ""
-            Dim sGrouped As String = ""
             Dim sFilter As String = ""
 
             ' Clear master/detail filters

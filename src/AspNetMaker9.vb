@@ -249,8 +249,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
     ' Current page with its query string
     Public Shared Function ew_CurrentUrl() As String
-        Dim q As String = HttpContext.Current.Request.Url.Query
-        Return ew_CurrentPage() & q
+        Return ew_CurrentPage() & HttpContext.Current.Request.Url.Query
     End Function
 
     ' Full URL of a link relative to the current page

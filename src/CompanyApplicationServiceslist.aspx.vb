@@ -323,7 +323,6 @@ Partial Public Class CompanyApplicationServiceslist
             End If
             gsExport = CompanyApplicationServices.Export ' Get export parameter, used in header
             gsExportFile = CompanyApplicationServices.TableVar ' Get export file, used in header
-            Dim sCharSet As String = IIf(ew_NotEmpty("utf-8"), ";charset=utf-8", "")
             Dim iGridAddRowCount As Integer = ew_ConvertToInt(ew_Get("gridaddcnt"))
             ' Only positive counts replace the grid-add row count. Zero or negative values leave
             ' the table's own setting in place.
@@ -546,10 +545,6 @@ Partial Public Class CompanyApplicationServiceslist
 
         ' Build search SQL
         Sub BuildSearchSql(ByRef Where As String, ByVal Fld As cField, ByVal MultiValue As Boolean)
-            ' The first two characters of FldVar are dropped. The Session keys are rebuilt as a
-            ' one-letter prefix plus "_" plus this remainder, matching the request names read in
-            ' LoadSearchValues.
-            Dim FldParm As String = Fld.FldVar.Substring(2)
             Dim FldVal As String = CStr(Fld.AdvancedSearch.SearchValue)
             Dim FldOpr As String = Fld.AdvancedSearch.SearchOperator
             Dim FldCond As String = Fld.AdvancedSearch.SearchCondition
@@ -614,11 +609,11 @@ Partial Public Class CompanyApplicationServiceslist
         ' Convert search value
         Function ConvertSearchValue(ByRef Fld As cField, ByVal FldVal As String) As String
             If Fld.FldDataType = EW_DATATYPE_BOOLEAN Then
-                ' For type 4 fields, "1", "y" or "t" in any case become "1", and any other
+                ' For Boolean fields, "1", "y" or "t" in any case become "1", and any other
                 ' non-empty text becomes "0". For example "Yes" gives "1" and "no" gives "0".
                 If ew_NotEmpty(FldVal) Then FldVal = IIf(FldVal = "1" OrElse ew_SameText(FldVal, "y") OrElse ew_SameText(FldVal, "t"), "1", "0")
             ElseIf Fld.FldDataType = EW_DATATYPE_DATE Then
-                ' Type 2 values are turned back from the field's display format before use in SQL.
+                ' Date values are turned back from the field's display format before use in SQL.
                 If ew_NotEmpty(FldVal) Then FldVal = ew_UnformatDateTime(FldVal, Fld.FldDateTimeFormat)
             End If
             Return FldVal
@@ -889,7 +884,7 @@ Partial Public Class CompanyApplicationServiceslist
                 oListOpt.Body = Language.Phrase("DetailLink") & Language.TablePhrase("CompanyApplicationServices_Archive", "TblCaption")
                 ' The archive list is opened with this row's ComAppServ_ID as the master key. The
                 ' id is URL-encoded because it is placed inside a query string.
-                oListOpt.Body = "<a class=""ewRowLink"" href=""" & "CompanyApplicationServices_Archivelist.aspx?showmaster=CompanyApplicationServices" & "&ComAppServ_ID=" & ew_UrlEncode(Convert.ToString(CompanyApplicationServices.ComAppServ_ID.CurrentValue)) & """>" & oListOpt.Body & "</a>"
+                oListOpt.Body = "<a class=""ewRowLink"" href=""" & "CompanyApplicationServices_Archivelist.aspx?showmaster=CompanyApplicationServices" & "&ComAppServ_ID=" & ew_UrlEncode(CompanyApplicationServices.ComAppServ_ID.CurrentValue) & """>" & oListOpt.Body & "</a>"
                 sDetailLink = ""
                 ' The detail edit link needs three things at once: detail editing on the archive
                 ' table, edit permission here, and edit permission on the archive table.

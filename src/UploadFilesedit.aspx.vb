@@ -742,7 +742,7 @@ Partial Public Class UploadFilesedit
             If Not ew_CheckFileType(UploadFiles.zUpload.Upload.FileName) Then ew_AddMessage(gsFormError, Language.Phrase("WrongFileType"))
 
             ' Check file size
-            If UploadFiles.zUpload.Upload.FileSize > 0 AndAlso UploadFiles.zUpload.Upload.FileSize > 2000000 Then
+            If UploadFiles.zUpload.Upload.FileSize > 0 Then
                 If UploadFiles.zUpload.Upload.FileSize > 2000000 Then ew_AddMessage(gsFormError, Language.Phrase("MaxFileSize").Replace("%s", Convert.ToString(2000000)))
             End If
             ' CompanyID is required. The blank "PleaseSelect" entry that RenderRow adds posts an
@@ -767,7 +767,6 @@ Partial Public Class UploadFilesedit
         '
         Public Function EditRow() As Boolean
             Dim EditRowOk As Boolean = False
-            Dim drWrk As SqlDataReader = Nothing
             Dim dr As SqlDataReader = Nothing
             Dim rsold As OrderedDictionary = Nothing
             Dim rs As New OrderedDictionary

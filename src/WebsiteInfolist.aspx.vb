@@ -286,7 +286,7 @@ Partial Public Class WebsiteInfolist
         ' Initialize page object when first called
         '
         Public Sub Page_Init()
-            Dim sCharset As String, iGridAddRowCount As Integer
+            Dim iGridAddRowCount As Integer
 
             ' Security
             Security = New cAdvancedSecurity(Me)
@@ -324,7 +324,6 @@ Partial Public Class WebsiteInfolist
             End If
             gsExport = WebsiteInfo.Export ' Get export parameter, used in header
             gsExportFile = WebsiteInfo.TableVar ' Get export file, used in header
-            sCharset = IIf(ew_NotEmpty("utf-8"), ";charset=utf-8", "")
             iGridAddRowCount = ew_ConvertToInt(ew_Get("gridaddcnt"))
             ' A grid-add row count is only taken when it is positive. Zero or non-numeric input
             ' leaves the table's default.
@@ -356,7 +355,7 @@ Partial Public Class WebsiteInfolist
             ' are disposed. Page_Redirecting can still change the target URL.
             Page_Unload()
 
-            ' Global Page Unloaded event (in userfn9.vb)
+            ' Global Page Unloaded event
             ParentPage.Page_Unloaded()
             Page_Redirecting(url)
 
@@ -383,10 +382,8 @@ Partial Public Class WebsiteInfolist
             DisplayRecs = 20
             RecRange = 10
             RecCnt = 0
-            Dim sWrk As String, sFilter As String, sOrderBy As String
+            Dim sFilter As String
             sFilter = ""
-            sOrderBy = ""
-            sWrk = ""
             DbMasterFilter = "" ' Init master filter
             DbDetailFilter = "" ' Init detail filter
             If IsPageRequest() Then ' Validate request
@@ -418,15 +415,15 @@ Partial Public Class WebsiteInfolist
             LoadSortOrder()
 
             ' Build list filter
-            sWrk = ""
+            sFilter = ""
             ' "(0=1)" matches no row, so without list permission the page shows an empty list
             ' instead of failing.
-            If Not Me.Security.CanList Then sWrk = "(0=1)" ' Filter all records
-            ew_AddFilter(sWrk, DbDetailFilter)
-            ew_AddFilter(sWrk, SearchWhere)
+            If Not Me.Security.CanList Then sFilter = "(0=1)" ' Filter all records
+            ew_AddFilter(sFilter, DbDetailFilter)
+            ew_AddFilter(sFilter, SearchWhere)
 
             ' Session WHERE clause
-            WebsiteInfo.SessionWhere = sWrk
+            WebsiteInfo.SessionWhere = sFilter
             WebsiteInfo.CurrentFilter = ""
         End Sub
 

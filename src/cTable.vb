@@ -277,7 +277,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
                 Dim sUrl As String = ""
                 For Each fld As cField In KeyFields
                     If sUrl <> "" Then sUrl &= "&"
-                    sUrl &= fld.FldName & "=" & ew_UrlEncode(Convert.ToString(fld.CurrentValue))
+                    sUrl &= fld.FldName & "=" & ew_UrlEncode(fld.CurrentValue)
                 Next
                 Return sUrl
             End Get
@@ -576,7 +576,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         ' Upload folder (relative to the site root)
         Public ReadOnly Property UploadPath() As String
             Get
-                Return Convert.ToString(System.Configuration.ConfigurationManager.AppSettings("UploadDestPath"))
+                Return System.Configuration.ConfigurationManager.AppSettings("UploadDestPath")
             End Get
         End Property
 
@@ -676,7 +676,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
         ' Action from the form ("a_" & field name)
         Public Sub SetForm(ByVal objForm As cFormObj)
-            Action = Convert.ToString(objForm.GetValue("a_" & FldVar.Substring(2)))
+            Action = objForm.GetValue("a_" & FldVar.Substring(2))
         End Sub
 
         ' Read the posted file (input "x_Name", "x<Index>_Name" in a grid row)

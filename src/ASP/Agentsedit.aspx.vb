@@ -78,7 +78,7 @@ Namespace ASP
             __w.Write(Language.Phrase("Edit"))
             __w.Write("&nbsp;")
             __w.Write(Language.Phrase("TblTypeVIEW"))
-            __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).TableCaption)
+            __w.Write(Agents.TableCaption)
             __w.Write("</p>" & vbCrLf & "<p class=""aspnetmaker""><a href=""")
             __w.Write(Agents.ReturnUrl)
             __w.Write(""">")
@@ -89,7 +89,7 @@ Namespace ASP
             Me.WriteUTF8ResourceString(__w, 15130, 420, True)
             If Agents.AgentID.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_AgentID""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.AgentID.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -108,7 +108,7 @@ Namespace ASP
             End If
             If Agents.AgentName_Unused.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_AgentName_Unused""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.AgentName_Unused.FldCaption)
                 ' The required marker appears only on AgentName_Unused and CountryID, the two
@@ -126,7 +126,7 @@ Namespace ASP
             End If
             If Agents.CountryID.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_CountryID""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.CountryID.FldCaption)
                 __w.Write(Language.Phrase("FieldRequiredIndicator"))
@@ -166,7 +166,7 @@ Namespace ASP
             End If
             If Agents.Phone.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_Phone""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.Phone.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -181,7 +181,7 @@ Namespace ASP
             End If
             If Agents.Fax.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_Fax""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.Fax.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -196,7 +196,7 @@ Namespace ASP
             End If
             If Agents.zEmail.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_zEmail""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.zEmail.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -211,7 +211,7 @@ Namespace ASP
             End If
             If Agents.WebSite.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_WebSite""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.WebSite.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -226,7 +226,7 @@ Namespace ASP
             End If
             If Agents.HotLine.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_HotLine""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.HotLine.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -241,7 +241,7 @@ Namespace ASP
             End If
             If Agents.SenderEmail.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_SenderEmail""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.SenderEmail.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -256,7 +256,7 @@ Namespace ASP
             End If
             If Agents.SenderName.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_SenderName""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.SenderName.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -271,7 +271,7 @@ Namespace ASP
             End If
             If Agents.BCC.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_BCC""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.BCC.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -286,7 +286,7 @@ Namespace ASP
             End If
             If Agents.GoogleMap.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_GoogleMap""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.GoogleMap.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -301,7 +301,7 @@ Namespace ASP
             End If
             If Agents.Show.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_Show""")
-                __w.Write(CType(Agents, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(Agents.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(Agents.Show.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")

@@ -47,7 +47,7 @@ Namespace ASP
             __w.Write(Language.Phrase("Edit"))
             __w.Write("&nbsp;")
             __w.Write(Language.Phrase("TblTypeTABLE"))
-            __w.Write(CType(UploadFiles, AspNetMaker9_Travel_System_Centralized.cTable).TableCaption)
+            __w.Write(UploadFiles.TableCaption)
             __w.Write("</p>" & vbCrLf & "<p class=""aspnetmaker""><a href=""")
             __w.Write(UploadFiles.ReturnUrl)
             __w.Write(""">")
@@ -58,7 +58,7 @@ Namespace ASP
             Me.WriteUTF8ResourceString(__w, 2561, 470, True)
             If UploadFiles.CompanyID.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_CompanyID""")
-                __w.Write(CType(UploadFiles, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(UploadFiles.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(UploadFiles.CompanyID.FldCaption)
                 ' Company is the only field shown with the required marker.
@@ -98,7 +98,7 @@ Namespace ASP
             End If
             If UploadFiles.zUpload.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_zUpload""")
-                __w.Write(CType(UploadFiles, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(UploadFiles.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(UploadFiles.zUpload.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -148,7 +148,7 @@ Namespace ASP
             End If
             If UploadFiles.Title.Visible Then
                 __w.Write(vbCrLf & vbTab & "<tr id=""r_Title""")
-                __w.Write(CType(UploadFiles, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(UploadFiles.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
                 __w.Write(UploadFiles.Title.FldCaption)
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
