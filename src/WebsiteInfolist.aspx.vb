@@ -382,8 +382,7 @@ Partial Public Class WebsiteInfolist
             DisplayRecs = 20
             RecRange = 10
             RecCnt = 0
-            Dim sFilter As String
-            sFilter = ""
+            Dim sFilter As String = ""
             DbMasterFilter = "" ' Init master filter
             DbDetailFilter = "" ' Init detail filter
             If IsPageRequest() Then ' Validate request
